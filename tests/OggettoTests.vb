@@ -34,4 +34,52 @@ Public Class OggettoTests
         End Using
     End Sub
 
+    ' The second status is set after the first: an unknown one (9) keeps the previous icon,
+    ' except for the coordinator, which falls back to COO_NORMAL.
+    <Theory>
+    <InlineData("OBJ0", "2", 3, 3, "COO_YELLOW")>
+    <InlineData("OBJ0", "2", 5, 9, "COO_NORMAL")>
+    <InlineData("OBJ1", "2", 4, 4, "NET_RED")>
+    <InlineData("OBJ1", "2", 2, 9, "NET_GREEN")>
+    <InlineData("OBJ1", "1", 3, 3, "NET_SENSOR_YELLOW")>
+    <InlineData("OBJ1", "5", 3, 3, "NET_GHOST_RED")>
+    Public Sub IconFollowsKindAndStatus(ByVal name As String, ByVal type As String, ByVal status As Byte, ByVal nextStatus As Byte, ByVal icon As String)
+        Using node As New Oggetto(10, 1)
+            node.Name = name
+            node.Type = type
+            node.Status = status
+            node.Status = nextStatus
+            Assert.EndsWith("\Icon\" & icon & ".ico", CStr(Field(node, "nomeicona")))
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData("N1", "A1B2C3")>
+    <InlineData("COO", "0013A20040A1B2C3")>
+    Public Sub RedrawKeepsTheMacsLastSixCharactersUnlessTheLabelIsCOO(ByVal label As String, ByVal mac As String)
+        Using node As New Oggetto(10, 1)
+            node.SHORTLabel = label
+            node.MAC = "0013A20040A1B2C3"
+            node.Type = "2"
+            node.Status = 2
+            Assert.Equal(mac, node.MAC)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FlashLastsOneTick()
+        Using node As New Oggetto(10, 1)
+            node.Type = "2"
+            node.Status = 2
+            node.FlashObject()
+            Assert.True(CBool(Field(node, "eccita")))
+            Dim waited As Integer = 0
+            While CBool(Field(node, "eccita")) AndAlso waited < 3000
+                Threading.Thread.Sleep(20)
+                waited += 20
+            End While
+            Assert.False(CBool(Field(node, "eccita")))
+        End Using
+    End Sub
+
 End Class
