@@ -257,7 +257,8 @@ Public Class Oggetto
         Dim dot(8) As System.Drawing.Point
         Dim bg As BufferedGraphicsContext = BufferedGraphicsManager.Current
         ' ... sets the same size as the current drawing surface
-        Dim my_bg As BufferedGraphics = bg.Allocate(Me.CreateGraphics(), Me.DisplayRectangle)
+        Dim gr As Graphics = Me.CreateGraphics()
+        Dim my_bg As BufferedGraphics = bg.Allocate(gr, Me.DisplayRectangle)
 
         If IsEndDevice Or (m_type = 1) Then
             my_bg.Graphics.Clear(Color.Khaki)
@@ -282,21 +283,25 @@ Public Class Oggetto
             my_bg.Graphics.DrawString(m_mac, myfont, mybrushng, punto)
         End If
 
-        ' When no icon path has been chosen yet, this exits before Render, so nothing drawn above
-        ' reaches the screen.
-        If nomeicona = "" Then Exit Sub
-        Dim Icona As New System.Drawing.Icon(nomeicona)
-        my_bg.Graphics.DrawIcon(Icona, New Rectangle(10, 2, 30, 30))
-        my_bg.Graphics.DrawEllipse(New System.Drawing.Pen(Color.BurlyWood), 1, 1, Me.Width - 2, Me.Height - 2)
-        my_bg.Render()
+        ' When no icon path has been chosen yet, Render is skipped, so nothing drawn above reaches
+        ' the screen.
+        If nomeicona <> "" Then
+            Dim Icona As New System.Drawing.Icon(nomeicona)
+            Dim mypen As New System.Drawing.Pen(Color.BurlyWood)
+            my_bg.Graphics.DrawIcon(Icona, New Rectangle(10, 2, 30, 30))
+            my_bg.Graphics.DrawEllipse(mypen, 1, 1, Me.Width - 2, Me.Height - 2)
+            my_bg.Render()
+            Icona.Dispose()
+            mypen.Dispose()
+        End If
 
-        mybrush = Nothing
-        mybrushng = Nothing
-        Icona = Nothing
-        myfont = Nothing
+        mybrush.Dispose()
+        mybrushng.Dispose()
+        myfont.Dispose()
 
         punto = Nothing
         my_bg.Dispose()
+        gr.Dispose()
     End Sub
 
     ''' <summary>
