@@ -277,10 +277,8 @@ Public Class Oggetto
             my_bg.Graphics.DrawString(m_label, myfont, mybrush, punto)
             punto.X = 2
             punto.Y = 27
-            ' This overwrites the stored MAC with its last six characters, so MAC returns the
-            ' shortened text afterwards; for example "0013A20040A1B2C3" becomes "A1B2C3".
-            m_mac = Microsoft.VisualBasic.Strings.Right(m_mac, 6)
-            my_bg.Graphics.DrawString(m_mac, myfont, mybrushng, punto)
+            ' Only the MAC's last six characters are drawn; the stored MAC stays whole.
+            my_bg.Graphics.DrawString(Microsoft.VisualBasic.Strings.Right(m_mac, 6), myfont, mybrushng, punto)
         End If
 
         ' When no icon path has been chosen yet, Render is skipped, so nothing drawn above reaches

@@ -53,16 +53,34 @@ Public Class OggettoTests
         End Using
     End Sub
 
+    ' The node is shown on a form and read back from the screen: only the MAC is drawn in red.
     <Theory>
-    <InlineData("N1", "A1B2C3")>
-    <InlineData("COO", "0013A20040A1B2C3")>
-    Public Sub RedrawKeepsTheMacsLastSixCharactersUnlessTheLabelIsCOO(ByVal label As String, ByVal mac As String)
-        Using node As New Oggetto(10, 1)
+    <InlineData("N1", True)>
+    <InlineData("COO", False)>
+    Public Sub RedrawShowsTheMacInRedUnlessTheLabelIsCOOAndKeepsItWhole(ByVal label As String, ByVal shown As Boolean)
+        Using form As New Form With {.StartPosition = FormStartPosition.Manual, .Location = New Point(0, 0)}
+            Dim node As New Oggetto(10, 1)
             node.SHORTLabel = label
             node.MAC = "0013A20040A1B2C3"
+            form.Controls.Add(node)
+            form.Show()
+            Application.DoEvents()
             node.Type = "2"
             node.Status = 2
-            Assert.Equal(mac, node.MAC)
+            Dim red As Integer = 0
+            Using shot As New Bitmap(50, 50)
+                Using g As Graphics = Graphics.FromImage(shot)
+                    g.CopyFromScreen(node.PointToScreen(Point.Empty), Point.Empty, node.Size)
+                End Using
+                For x As Integer = 0 To 49
+                    For y As Integer = 0 To 49
+                        Dim c As Color = shot.GetPixel(x, y)
+                        If c.R > 200 AndAlso c.G < 120 AndAlso c.B < 120 Then red += 1
+                    Next
+                Next
+            End Using
+            Assert.Equal(shown, red > 0)
+            Assert.Equal("0013A20040A1B2C3", node.MAC)
         End Using
     End Sub
 
