@@ -225,17 +225,18 @@ Public Class Oggetto
     ''' normally.
     ''' </summary>
     Public Sub FlashObject()
+        Timer.Dispose()
         Timer = New System.Timers.Timer
         Timer.Interval = 100
-        AddHandler Timer.Elapsed, AddressOf Me.TimerFlash
+        Timer.SynchronizingObject = Me
         eccita = True
         Timer.Start()
         Me.UpdateGraphics()
     End Sub
 
     ''' <summary>
-    ''' System.Timers.Timer raises Elapsed on a thread-pool thread, so this redraw runs off the UI
-    ''' thread.
+    ''' SynchronizingObject makes the timer raise Elapsed on the control's own thread, so this redraw
+    ''' runs on the UI thread.
     ''' </summary>
     Private Sub TimerFlash(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles Timer.Elapsed
         Timer.Stop()

@@ -84,15 +84,19 @@ Public Class OggettoTests
         End Using
     End Sub
 
+    ' The tick is handled on the control's own thread, so the flash stays set until that thread
+    ' pumps its messages.
     <Fact>
-    Public Sub FlashLastsOneTick()
+    Public Sub FlashLastsOneTickOnTheControlsThread()
         Using node As New Oggetto(10, 1)
             node.Type = "2"
             node.Status = 2
             node.FlashObject()
+            Threading.Thread.Sleep(300)
             Assert.True(CBool(Field(node, "eccita")))
             Dim waited As Integer = 0
             While CBool(Field(node, "eccita")) AndAlso waited < 3000
+                Application.DoEvents()
                 Threading.Thread.Sleep(20)
                 waited += 20
             End While
