@@ -255,7 +255,6 @@ Public Class Oggetto
         Dim mybrushng As System.Drawing.SolidBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Red)
         Dim punto As New PointF
 
-        Dim dot(8) As System.Drawing.Point
         Dim bg As BufferedGraphicsContext = BufferedGraphicsManager.Current
         ' ... sets the same size as the current drawing surface
         Dim gr As Graphics = Me.CreateGraphics()
@@ -298,7 +297,6 @@ Public Class Oggetto
         mybrushng.Dispose()
         myfont.Dispose()
 
-        punto = Nothing
         my_bg.Dispose()
         gr.Dispose()
     End Sub
