@@ -4,9 +4,6 @@ Imports System.Threading
 Public Class Oggetto
     Inherits System.Windows.Forms.Control
 
-
-    Private mybrush As System.Drawing.SolidBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Black)
-
 #Region "Campi"
     Private m_preso As Boolean
     Private m_Status As Byte
