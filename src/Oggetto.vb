@@ -1,6 +1,3 @@
-Imports System.Drawing.Drawing2D
-Imports System.Drawing.Graphics
-Imports System.Threading
 Public Class Oggetto
     Inherits System.Windows.Forms.Control
 
